@@ -39,7 +39,7 @@ Friend Module FileAssociations
     Private Function RegisterExt(ext As String, progId As String, friendlyName As String, exePath As String) As Boolean
         Try
             ' Register extension default value to progId
-            Using extKey = Registry.CurrentUser.CreateSubKey("Software\\Classes\\" & ext)
+            Using extKey = Registry.CurrentUser.CreateSubKey("Software\Classes\" & ext)
                 If extKey Is Nothing Then Return False
                 ' Convert.ToString turns a missing default value into an empty string, so an
                 ' absent value counts as different.
@@ -49,7 +49,7 @@ Friend Module FileAssociations
             End Using
 
             ' Register ProgId default value to friendly name
-            Using progKey = Registry.CurrentUser.CreateSubKey("Software\\Classes\\" & progId)
+            Using progKey = Registry.CurrentUser.CreateSubKey("Software\Classes\" & progId)
                 If progKey Is Nothing Then Return False
                 If Not (Convert.ToString(progKey.GetValue(String.Empty)) = friendlyName) Then
                     progKey.SetValue(String.Empty, friendlyName, RegistryValueKind.String)
@@ -57,7 +57,7 @@ Friend Module FileAssociations
             End Using
 
             ' shell\open\command -> "path\to\exe" "%1"
-            Using cmdKey = Registry.CurrentUser.CreateSubKey("Software\\Classes\\" & progId & "\\shell\\open\\command")
+            Using cmdKey = Registry.CurrentUser.CreateSubKey("Software\Classes\" & progId & "\shell\open\command")
                 If cmdKey Is Nothing Then Return False
                 Dim cmdVal As String = """" & exePath & """ ""%1"""
                 If Not (Convert.ToString(cmdKey.GetValue(String.Empty)) = cmdVal) Then
@@ -66,7 +66,7 @@ Friend Module FileAssociations
             End Using
 
             ' DefaultIcon -> exe,0
-            Using iconKey = Registry.CurrentUser.CreateSubKey("Software\\Classes\\" & progId & "\\DefaultIcon")
+            Using iconKey = Registry.CurrentUser.CreateSubKey("Software\Classes\" & progId & "\DefaultIcon")
                 If iconKey Is Nothing Then Return False
                 Dim iconVal As String = exePath & ",0"
                 If Not (Convert.ToString(iconKey.GetValue(String.Empty)) = iconVal) Then
